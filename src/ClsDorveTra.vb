@@ -1043,7 +1043,29 @@ Public Class ClsDorveTra
     End Function
 
     Private Function DataConversionRispostaImpostaIdLettore(bytes() As Byte) As Boolean
-        Return False
+        Try
+            Dim ret As New structGeneric
+            Dim strByte() As Byte = Nothing
+
+            ret.SM = bytes(0)
+            ret.Comando = bytes(1)
+            ret.ID = bytes(2)
+
+            strByte = {bytes(6), bytes(5), bytes(4), bytes(3)}
+            ret.CHKSUM = BitConverter.ToInt32(strByte, 0)
+
+            strByte = {bytes(8), bytes(7)}
+            ret.EM = BitConverter.ToInt16(strByte, 0)
+
+            If ChecksumOutput(bytes, 3, ret.CHKSUM) Then
+                Return True
+            Else
+                Return False
+            End If
+
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
     Private Function DataConversionRispostaNumeroTransitiMemorizzati(bytes() As Byte) As Boolean
