@@ -9,6 +9,10 @@ Public Class FormMain
     ''' The status shown in lblInfo after its "Info:" text.
     ''' </summary>
     Private StatoInfo As String = String.Empty
+    ''' <summary>
+    ''' The thread that connects the ticked decoders; Nothing while no connect is in progress.
+    ''' </summary>
+    Private thConnessione As Threading.Thread = Nothing
 
     ''' <summary>
     ''' Every message box of the window goes through here, with strAttenzione as its title.
@@ -113,6 +117,171 @@ Public Class FormMain
             p.lblTemperatura.Text = My.Resources.IT.lblTemperatura
             p.lblTensione.Text = My.Resources.IT.lblTensione
         Next
+    End Sub
+
+    Private Sub tsbEdit_Click(sender As Object, e As EventArgs) Handles tsbEdit.Click
+        For Each p In Pannelli.Values
+            p.Descrizione_ReadOnly = False
+            p.IndirizzoIp_ReadOnly = False
+        Next
+        tsbSave.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Copies the panels into Decoders and writes FileConfigurazione, without the connections.
+    ''' </summary>
+    Private Sub tsbSave_Click(sender As Object, e As EventArgs) Handles tsbSave.Click
+        For Each kv In Pannelli
+            Decoders(kv.Key).Descrizione = kv.Value.Descrizione
+            Decoders(kv.Key).IndirizzoIp = kv.Value.IndirizzoIp
+            kv.Value.Descrizione_ReadOnly = True
+            kv.Value.IndirizzoIp_ReadOnly = True
+        Next
+        ' FileConfigurazione is built with backslashes; its folder is the part before the last one.
+        IO.Directory.CreateDirectory(FileConfigurazione.Substring(0, FileConfigurazione.LastIndexOf("\")))
+        IO.File.WriteAllText(FileConfigurazione, Newtonsoft.Json.JsonConvert.SerializeObject(Decoders.ToDictionary(Function(kv) kv.Key, Function(kv) New With {kv.Value.Descrizione, kv.Value.IndirizzoIp}), Newtonsoft.Json.Formatting.Indented))
+        tsbSave.Enabled = False
+        MostraDecoders()
+    End Sub
+
+    Private Sub tsbSelectAll_Click(sender As Object, e As EventArgs) Handles tsbSelectAll.Click, tsbUnselectAll.Click
+        For Each p In Pannelli.Values.Where(Function(x) x.DecoderAbilitato)
+            p.DecoderSelezionato = sender Is tsbSelectAll
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The ticked decoders; with none, strAvviso_SelezioneDecoders shows and the list is empty.
+    ''' </summary>
+    Private Function Selezionati() As List(Of Integer)
+        Dim lista = Pannelli.Where(Function(kv) kv.Value.DecoderAbilitato AndAlso kv.Value.DecoderSelezionato).Select(Function(kv) kv.Key).ToList()
+        If lista.Count = 0 Then
+            Messaggio(strAvviso_SelezioneDecoders, MessageBoxButtons.OK)
+        End If
+        Return lista
+    End Function
+
+    Private Sub tsbConnect_Click(sender As Object, e As EventArgs) Handles tsbConnect.Click
+        Dim lista = Selezionati()
+        If lista.Count = 0 Then Return
+        Dim propri = Net.Dns.GetHostAddresses(Net.Dns.GetHostName()).Select(Function(a) a.ToString())
+        If lista.Any(Function(n) propri.Contains(Decoders(n).IndirizzoIp.Trim)) Then
+            Messaggio(strAvviso_IndirizzoIpUguale, MessageBoxButtons.OK)
+            Return
+        End If
+        MostraInfo(strAttendi)
+        thConnessione = New Threading.Thread(Sub() Connetti(lista)) With {.IsBackground = True}
+        AggiornaComandi()
+        thConnessione.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Runs off the UI thread, since OpenTcpClient waits for the decoder's id with no time limit.
+    ''' </summary>
+    Private Sub Connetti(lista As List(Of Integer))
+        Dim falliti As New List(Of Integer)
+        For Each n In lista
+            Dim dt As New ClsDorveTra(CStr(n), Decoders(n).IndirizzoIp, DecoderTcpPort)
+            AddHandler dt.RxData, AddressOf DorveTra_RxData
+            AddHandler dt.StatoLettore, AddressOf DorveTra_StatoLettore
+            Decoders(n).DorveTra = dt
+            If Not dt.OpenTcpClient() Then
+                Decoders(n).DorveTra = Nothing
+                falliti.Add(n)
+            End If
+        Next
+        BeginInvoke(Sub() FineConnessione(lista, falliti))
+    End Sub
+
+    Private Sub FineConnessione(lista As List(Of Integer), falliti As List(Of Integer))
+        ' Nothing here means the connect was cancelled after it ended.
+        If thConnessione Is Nothing Then Return
+        thConnessione = Nothing
+        For Each n In falliti
+            Messaggio(strAvviso_ImpossibileConnettereDecoder & " " & Decoders(n).IndirizzoIp, MessageBoxButtons.OK)
+        Next
+        If falliti.Count = lista.Count Then
+            Messaggio(strAvviso_ImpossibileConnettereDecoders, MessageBoxButtons.OK)
+            tsbDisconnect_Click(Nothing, EventArgs.Empty)
+        ElseIf falliti.Count > 0 AndAlso Messaggio(strDomanda_ContinuareSoloDisponibili, MessageBoxButtons.YesNo) = DialogResult.No Then
+            tsbDisconnect_Click(Nothing, EventArgs.Empty)
+        Else
+            For Each n In lista.Except(falliti)
+                Pannelli(n).Link = True
+            Next
+            MostraInfo(String.Empty)
+            AggiornaComandi()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Ends a connect in progress, also one waiting inside OpenTcpClient, and closes what opened.
+    ''' </summary>
+    Friend Sub tsbCancel_Click(sender As Object, e As EventArgs) Handles tsbCancel.Click
+        If thConnessione IsNot Nothing Then
+            thConnessione.Abort()
+            thConnessione.Join()
+            thConnessione = Nothing
+        End If
+        tsbDisconnect_Click(Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub tsbDisconnect_Click(sender As Object, e As EventArgs) Handles tsbDisconnect.Click
+        For Each kv In Decoders
+            If kv.Value.DorveTra IsNot Nothing Then
+                kv.Value.DorveTra.CloseTcpClient()
+                kv.Value.DorveTra = Nothing
+            End If
+            Pannelli(kv.Key).Link = False
+            Pannelli(kv.Key).DataRx = False
+        Next
+        MostraInfo(String.Empty)
+        AggiornaComandi()
+    End Sub
+
+    Private Function Connesso() As Boolean
+        Return Decoders.Values.Any(Function(d) d.DorveTra IsNot Nothing)
+    End Function
+
+    ''' <summary>
+    ''' While connecting only tsbCancel works; while connected the decoders cannot be edited.
+    ''' </summary>
+    Private Sub AggiornaComandi()
+        Dim inCorso = thConnessione IsNot Nothing
+        For Each c As ToolStripItem In ts.Items
+            c.Enabled = Not inCorso
+        Next
+        pnlComandi.Enabled = Not inCorso
+        tsbCancel.Enabled = inCorso
+        tsbConnect.Enabled = Not inCorso AndAlso Not Connesso()
+        tsbDisconnect.Enabled = Not inCorso AndAlso Connesso()
+        tsbEdit.Enabled = tsbConnect.Enabled
+        tsbSave.Enabled = tsbEdit.Enabled AndAlso Not Pannelli.Values.All(Function(p) p.IndirizzoIp_ReadOnly)
+    End Sub
+
+    ''' <summary>
+    ''' Events of ClsDorveTra come on its reader thread: azione runs on the UI thread, on the panel
+    ''' of the decoder, while sender is still its connection.
+    ''' </summary>
+    Private Sub SuPannello(sender As Object, azione As Action(Of DorveTraControlPanel))
+        If IsDisposed OrElse Not IsHandleCreated Then Return
+        BeginInvoke(Sub()
+                        Dim n = CInt(DirectCast(sender, ClsDorveTra).Name)
+                        If Decoders(n).DorveTra Is sender Then azione(Pannelli(n))
+                    End Sub)
+    End Sub
+
+    Private Sub DorveTra_RxData(sender As Object)
+        SuPannello(sender, Sub(p) p.DataRx = Not p.DataRx)
+    End Sub
+
+    Private Sub DorveTra_StatoLettore(sender As Object, s As structStatoLettore)
+        SuPannello(sender, Sub(p)
+                               p.DataOra = Date.ParseExact(s.Param1 & s.Param2, "yyMMddHHmmss", Globalization.CultureInfo.InvariantCulture).AddMilliseconds(s.Param3).ToString(FormatoDataOra)
+                               p.RTCC = s.Param4 <> 0
+                               p.Temperatura = s.Param5 & " °C"
+                               p.Tensione = (s.Param6 / 10).ToString("0.0") & " V"
+                           End Sub)
     End Sub
 
 End Class

@@ -34,13 +34,21 @@ Module Ambiente
         Return f
     End Function
 
+    ''' <summary>
+    ''' Cancels a connect in progress and closes every decoder before the window goes.
+    ''' </summary>
     Sub ChiudiFormMain(f As FormMain)
+        f.tsbCancel_Click(Nothing, EventArgs.Empty)
         EvleLix.My.MyProject.Forms.FormMain = Nothing
     End Sub
 
     ''' <summary>
     ''' Pumps the window's messages until condizione holds; False after secondi.
     ''' </summary>
+    Function ConfigurazioneDueDecoders() As String
+        Return "{""2"":{""Descrizione"":""Partenza"",""IndirizzoIp"":""127.0.0.2""},""3"":{""Descrizione"":""Arrivo"",""IndirizzoIp"":""127.0.0.3""}}"
+    End Function
+
     Function Attendi(condizione As Func(Of Boolean), Optional secondi As Double = 10) As Boolean
         Dim limite = Now.AddSeconds(secondi)
         Do Until condizione()
@@ -52,3 +60,32 @@ Module Ambiente
     End Function
 
 End Module
+
+''' <summary>
+''' The decoder stand-in, built beside the tests, running while a test class uses it; its clock is
+''' Offset seconds ahead of the PC's. Righe holds what it prints.
+''' </summary>
+Public Class DecoderStandIn
+    Implements IDisposable
+
+    Public Const Offset As Integer = 30
+    Public ReadOnly Righe As New Concurrent.ConcurrentQueue(Of String)
+    Private ReadOnly Processo As Process
+
+    Public Sub New()
+        Processo = Process.Start(New ProcessStartInfo("mono", "Decoder.exe " & Offset) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True,
+            .WorkingDirectory = IO.Path.GetDirectoryName(GetType(DecoderStandIn).Assembly.Location)})
+        AddHandler Processo.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then Righe.Enqueue(e.Data)
+        AddHandler Processo.ErrorDataReceived, Sub(s, e) If e.Data IsNot Nothing Then Righe.Enqueue(e.Data)
+        Processo.BeginOutputReadLine()
+        Processo.BeginErrorReadLine()
+        Assert.True(Attendi(Function() Righe.Any(Function(r) r.Contains("listening"))), "exited " & Processo.HasExited & ": " & String.Join("|", Righe))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Processo.Kill()
+        Processo.WaitForExit()
+    End Sub
+
+End Class

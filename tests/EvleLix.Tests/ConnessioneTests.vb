@@ -1,0 +1,144 @@
+''' <summary>
+''' Jobs 2 to 7: edit and save, select, connect, disconnect and live status, with the stand-in.
+''' </summary>
+Public Class ConnessioneTests
+    Implements IClassFixture(Of DecoderStandIn)
+
+    <Fact>
+    Public Sub ModificaESalva_IlProssimoAvvioMostraIDecoders()
+        IO.File.Delete(FileConfigurazione)
+        Dim f = ApriFormMain()
+        Try
+            f.tsbEdit.PerformClick()
+            Assert.False(f.Pannelli(4).IndirizzoIp_ReadOnly)
+            f.Pannelli(4).Descrizione = "Intermedio"
+            f.Pannelli(4).IndirizzoIp = "127.0.0.4"
+            f.tsbSave.PerformClick()
+            Assert.True(f.Pannelli(4).IndirizzoIp_ReadOnly)
+            Assert.True(f.Pannelli(4).DecoderAbilitato)
+            Assert.DoesNotContain("DorveTra", IO.File.ReadAllText(FileConfigurazione))
+        Finally
+            ChiudiFormMain(f)
+        End Try
+        f = ApriFormMain()
+        Try
+            Assert.Equal("Intermedio", f.Pannelli(4).Descrizione)
+            Assert.Equal("127.0.0.4", f.Pannelli(4).IndirizzoIp)
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SelezionaTutto_SoloIDecodersAbilitati_ENessunoSelezionatoAvvisa()
+        ScriviConfigurazione(ConfigurazioneDueDecoders())
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            Assert.True(f.Pannelli(2).DecoderSelezionato And f.Pannelli(3).DecoderSelezionato)
+            Assert.False(f.Pannelli(4).DecoderSelezionato)
+            f.tsbUnselectAll.PerformClick()
+            Assert.False(f.Pannelli(2).DecoderSelezionato Or f.Pannelli(3).DecoderSelezionato)
+            f.tsbConnect.PerformClick()
+            Assert.Equal({strAvviso_SelezioneDecoders}, Messaggi)
+            Assert.All(Decoders.Values, Sub(d) Assert.Null(d.DorveTra))
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Connetti_MostraLoStatoDeiDecoders_EDisconnetti()
+        ScriviConfigurazione(ConfigurazioneDueDecoders())
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            f.tsbConnect.PerformClick()
+            Assert.Equal(EvleLix.My.Resources.IT.lblInfo & " " & strAttendi, f.lblInfo.Text)
+            Assert.True(f.tsbCancel.Enabled And Not f.tsbConnect.Enabled)
+            Assert.True(Attendi(Function() f.Pannelli(2).Link And f.Pannelli(3).Link))
+            Assert.Equal(2, Decoders(2).DorveTra.IdLettore)
+            Assert.Equal(3, Decoders(3).DorveTra.IdLettore)
+            Assert.True(Attendi(Function() f.Pannelli(3).Temperatura <> String.Empty))
+            Assert.Equal("25 °C", f.Pannelli(3).Temperatura)
+            Assert.Equal("12.0 V", f.Pannelli(3).Tensione)
+            Assert.True(f.Pannelli(3).RTCC)
+            Dim oraDecoder = Date.ParseExact(f.Pannelli(3).DataOra, "dd/MM/yyyy HH:mm:ss.fff", Nothing)
+            Assert.InRange((oraDecoder - Now).TotalSeconds, DecoderStandIn.Offset - 3, DecoderStandIn.Offset + 1)
+            Assert.Empty(Messaggi)
+
+            f.tsbDisconnect.PerformClick()
+            Assert.False(f.Pannelli(2).Link Or f.Pannelli(2).DataRx)
+            Assert.Null(Decoders(2).DorveTra)
+            Assert.True(f.tsbConnect.Enabled)
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Connetti_IndirizzoDelPc_AvvisaENonConnette()
+        Dim proprio = Net.Dns.GetHostAddresses(Net.Dns.GetHostName()).First().ToString()
+        ScriviConfigurazione("{""1"":{""Descrizione"":""PC"",""IndirizzoIp"":""" & proprio & """}}")
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            f.tsbConnect.PerformClick()
+            Assert.Equal({strAvviso_IndirizzoIpUguale}, Messaggi)
+            Assert.Null(Decoders(1).DorveTra)
+            Assert.True(f.tsbConnect.Enabled)
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>
+''' Connects where no stand-in runs: nothing answers, or a listener accepts and never answers.
+''' </summary>
+Public Class ConnessioneSenzaDecoderTests
+
+    <Fact>
+    Public Sub Connetti_NessunDecoderRisponde_AvvisaPerOgnunoEPerTutti()
+        ScriviConfigurazione(ConfigurazioneDueDecoders())
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            f.tsbConnect.PerformClick()
+            Assert.True(Attendi(Function() Messaggi.Count = 3, 15))
+            Assert.Equal({strAvviso_ImpossibileConnettereDecoder & " 127.0.0.2", strAvviso_ImpossibileConnettereDecoder & " 127.0.0.3", strAvviso_ImpossibileConnettereDecoders}, Messaggi)
+            Assert.False(f.Pannelli(2).Link)
+            Assert.True(f.tsbConnect.Enabled)
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Annulla_ConnessioneFermaInAttesaDellId_TornaInattivo()
+        Dim ascolto As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.5"), DecoderTcpPort)
+        ascolto.Start()
+        ScriviConfigurazione("{""5"":{""Descrizione"":""Muto"",""IndirizzoIp"":""127.0.0.5""}}")
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            f.tsbConnect.PerformClick()
+            Dim client = ascolto.AcceptTcpClient()
+            Threading.Thread.Sleep(1500)
+            Assert.True(f.tsbCancel.Enabled)
+            f.tsbCancel.PerformClick()
+            Assert.Null(Decoders(5).DorveTra)
+            Assert.True(f.tsbConnect.Enabled And Not f.tsbCancel.Enabled)
+            Assert.False(f.Pannelli(5).Link)
+            ' The decoder's side sees the connection closed once it has read what was sent.
+            client.Client.ReceiveTimeout = 2000
+            Do While client.Client.Receive(New Byte(99) {}) > 0
+            Loop
+        Finally
+            ChiudiFormMain(f)
+            ascolto.Stop()
+        End Try
+    End Sub
+
+End Class
