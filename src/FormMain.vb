@@ -184,6 +184,10 @@ Public Class FormMain
             Dim dt As New ClsDorveTra(CStr(n), Decoders(n).IndirizzoIp, DecoderTcpPort)
             AddHandler dt.RxData, AddressOf DorveTra_RxData
             AddHandler dt.StatoLettore, AddressOf DorveTra_StatoLettore
+            AddHandler dt.RispostaConsultaDataOra, AddressOf DorveTra_RispostaConsultaDataOra
+            AddHandler dt.RispostaImpostaDataOra, AddressOf DorveTra_RileggiOra
+            AddHandler dt.RispostaAzzeraMillisecondi, AddressOf DorveTra_RileggiOra
+            AddHandler dt.RispostaResetMemoria, AddressOf DorveTra_RispostaResetMemoria
             Decoders(n).DorveTra = dt
             If Not dt.OpenTcpClient() Then
                 Decoders(n).DorveTra = Nothing
@@ -282,6 +286,116 @@ Public Class FormMain
                                p.Temperatura = s.Param5 & " °C"
                                p.Tensione = (s.Param6 / 10).ToString("0.0") & " V"
                            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The ticked decoders that are connected. With none ticked strAvviso_SelezioneDecoders shows,
+    ''' with none of them connected strAvviso_OpezioneSessioniChiuse, and the list is empty.
+    ''' </summary>
+    Private Function Connessi() As List(Of Integer)
+        Dim lista = Selezionati()
+        If lista.Count = 0 Then Return lista
+        lista = lista.Where(Function(n) Decoders(n).DorveTra IsNot Nothing).ToList()
+        If lista.Count = 0 Then
+            Messaggio(strAvviso_OpezioneSessioniChiuse, MessageBoxButtons.OK)
+        End If
+        Return lista
+    End Function
+
+    Private Sub btnGetTime_Click(sender As Object, e As EventArgs) Handles btnGetTime.Click
+        LeggiOra(Connessi())
+    End Sub
+
+    ''' <summary>
+    ''' Asks each decoder for its clock, waits a few seconds at most for the replies, shows them
+    ''' and warns where decoder and PC differ by more than a second.
+    ''' </summary>
+    Friend Sub LeggiOra(lista As List(Of Integer))
+        dictSyncDateTime = lista.ToDictionary(Function(n) n, Function(n) New SyncDateTime)
+        For Each n In lista
+            Decoders(n).DorveTra.ConsultaDataOra(Decoders(n).DorveTra.IdLettore)
+        Next
+        Dim limite = Now.AddSeconds(3)
+        Do Until dictSyncDateTime.Values.All(Function(s) s.IsReady) OrElse Now > limite
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Dim letture = dictSyncDateTime
+        dictSyncDateTime = Nothing
+        For Each kv In letture.Where(Function(x) x.Value.IsReady)
+            Pannelli(kv.Key).DataOra = kv.Value.DataOraDecoder.ToString(FormatoDataOra)
+            If Math.Abs((kv.Value.DataOraDecoder - kv.Value.DataOraPc).TotalSeconds) > 1 Then
+                Messaggio(strAvviso_DataOraDiversa1 & " " & kv.Value.DataOraDecoder.ToString(FormatoDataOra) & vbCrLf & strAvviso_DataOraDiversa2 & " " & kv.Value.DataOraPc.ToString(FormatoDataOra), MessageBoxButtons.OK)
+            End If
+        Next
+    End Sub
+
+    Private Sub btnSetTime_Click(sender As Object, e As EventArgs) Handles btnSetTime.Click
+        Dim lista = Connessi()
+        If lista.Count > 0 AndAlso Messaggio(strDomanda_AggiornaOrario, MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            ImpostaOra(lista)
+        End If
+    End Sub
+
+    Friend Sub ImpostaOra(lista As List(Of Integer))
+        For Each n In lista
+            Decoders(n).DorveTra.ImpostaDataOra(Decoders(n).DorveTra.IdLettore)
+        Next
+    End Sub
+
+    Private Sub btnSync_Click(sender As Object, e As EventArgs) Handles btnSync.Click
+        Dim lista = Connessi()
+        If lista.Count > 0 AndAlso Messaggio(strDomanda_Sincronizzare, MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            Sincronizza(lista)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A thread per decoder writes the PC's time, then zeroes the milliseconds. Both writes wait on
+    ''' SyncTcpWrite, set as the PC clock turns a second, so every decoder starts the same second.
+    ''' </summary>
+    Friend Sub Sincronizza(lista As List(Of Integer))
+        Dim threads = lista.Select(Function(n) New Threading.Thread(Sub()
+                                                                      Decoders(n).DorveTra.Sync_ImpostaDataOra()
+                                                                      Decoders(n).DorveTra.Sync_GenericWrite({n, ClsDorveTra.eProtocollo.AzzeraMillisecondi})
+                                                                  End Sub)).ToList()
+        threads.ForEach(Sub(t) t.Start())
+        Dim secondo = Now.Second
+        Do While Now.Second = secondo
+            Threading.Thread.Sleep(1)
+        Loop
+        SyncTcpWrite = True
+        threads.ForEach(Sub(t) t.Join())
+        SyncTcpWrite = False
+        LeggiOra(lista)
+    End Sub
+
+    Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
+        Dim lista = Connessi()
+        If lista.Count > 0 AndAlso Messaggio(strDomanda_Continuare, MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            AzzeraMemoria(lista)
+        End If
+    End Sub
+
+    Friend Sub AzzeraMemoria(lista As List(Of Integer))
+        For Each n In lista
+            Decoders(n).DorveTra.ResetMemoria(Decoders(n).DorveTra.IdLettore)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' After a new time or zeroed milliseconds, the decoder's clock is read again into its panel.
+    ''' </summary>
+    Private Sub DorveTra_RileggiOra(sender As Object)
+        DirectCast(sender, ClsDorveTra).ConsultaDataOra(DirectCast(sender, ClsDorveTra).IdLettore)
+    End Sub
+
+    Private Sub DorveTra_RispostaConsultaDataOra(sender As Object, s As structRispostaConsultaDataOra)
+        SuPannello(sender, Sub(p) p.DataOra = New Date(2000 + s.Anno, s.Mese, s.Giorno, s.Ore, s.Minuti, s.Secondi, s.Millisecondi).ToString(FormatoDataOra))
+    End Sub
+
+    Private Sub DorveTra_RispostaResetMemoria(sender As Object)
+        SuPannello(sender, Sub(p) MostraInfo(p.TitoloDecoder & " - " & btnReset.Text))
     End Sub
 
 End Class

@@ -49,6 +49,18 @@ Module Ambiente
         Return "{""2"":{""Descrizione"":""Partenza"",""IndirizzoIp"":""127.0.0.2""},""3"":{""Descrizione"":""Arrivo"",""IndirizzoIp"":""127.0.0.3""}}"
     End Function
 
+    ''' <summary>
+    ''' Opens the window on decoders 2 and 3 of the stand-in and connects both.
+    ''' </summary>
+    Function ApriEConnetti() As FormMain
+        ScriviConfigurazione(ConfigurazioneDueDecoders())
+        Dim f = ApriFormMain()
+        f.tsbSelectAll.PerformClick()
+        f.tsbConnect.PerformClick()
+        Assert.True(Attendi(Function() f.Pannelli(2).Link And f.Pannelli(3).Link))
+        Return f
+    End Function
+
     Function Attendi(condizione As Func(Of Boolean), Optional secondi As Double = 10) As Boolean
         Dim limite = Now.AddSeconds(secondi)
         Do Until condizione()
@@ -70,6 +82,10 @@ Public Class DecoderStandIn
 
     Public Const Offset As Integer = 30
     Public ReadOnly Righe As New Concurrent.ConcurrentQueue(Of String)
+    ''' <summary>
+    ''' How many lines the stand-in printed before Segna was last called.
+    ''' </summary>
+    Private Segno As Integer = 0
     Private ReadOnly Processo As Process
 
     Public Sub New()
@@ -82,6 +98,17 @@ Public Class DecoderStandIn
         Processo.BeginErrorReadLine()
         Assert.True(Attendi(Function() Righe.Any(Function(r) r.Contains("listening"))), "exited " & Processo.HasExited & ": " & String.Join("|", Righe))
     End Sub
+
+    Public Sub Segna()
+        Segno = Righe.Count
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the stand-in has printed, since Segna, a line with each of the texts.
+    ''' </summary>
+    Public Function HaStampato(ParamArray testi As String()) As Boolean
+        Return Attendi(Function() testi.All(Function(t) Righe.Skip(Segno).Any(Function(r) r.Contains(t))), 5)
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Processo.Kill()
