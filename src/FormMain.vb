@@ -398,4 +398,51 @@ Public Class FormMain
         SuPannello(sender, Sub(p) MostraInfo(p.TitoloDecoder & " - " & btnReset.Text))
     End Sub
 
+    Private Sub tsmiItaliano_Click(sender As Object, e As EventArgs) Handles tsmiItaliano.Click, tsmiInglese.Click
+        SetLingua(If(sender Is tsmiInglese, eLingue.EN, eLingue.IT))
+        ApplicaLingua()
+    End Sub
+
+    Private Sub tsbSupport_Click(sender As Object, e As EventArgs) Handles tsbSupport.Click
+        Avvia(ProgramAssistance)
+    End Sub
+
+    Private Sub tsbInstruction_Click(sender As Object, e As EventArgs) Handles tsbInstruction.Click
+        Avvia(DirectoryUtility & "Manuale.pdf")
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program, or opens the document with the program the system gives it; a missing
+    ''' file shows its path.
+    ''' </summary>
+    Private Sub Avvia(percorso As String)
+        If Not IO.File.Exists(percorso) Then
+            Messaggio(percorso, MessageBoxButtons.OK)
+        ElseIf percorso.EndsWith(ExtEXE) OrElse Environment.OSVersion.Platform <> PlatformID.Unix Then
+            Process.Start(percorso)
+        Else
+            ' Mono tries to run a document instead of handing it to the system, so xdg-open gets
+            ' it, with this system's path separator.
+            Process.Start("xdg-open", """" & percorso.Replace("\"c, "/"c) & """")
+        End If
+    End Sub
+
+    Private Sub tsbAbout_Click(sender As Object, e As EventArgs) Handles tsbAbout.Click
+        Messaggio(My.Application.Info.ProductName & vbCrLf & My.Application.Info.Version.ToString() & vbCrLf & My.Application.Info.CompanyName, MessageBoxButtons.OK)
+    End Sub
+
+    ''' <summary>
+    ''' Not while a connect is in progress; after the question, every decoder is closed.
+    ''' </summary>
+    Private Sub FormMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If thConnessione IsNot Nothing Then
+            Messaggio(strAvviso_InvioDecoders, MessageBoxButtons.OK)
+            e.Cancel = True
+        ElseIf Messaggio(strDomanda_ChiusuraProgramma, MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            tsbDisconnect_Click(Nothing, EventArgs.Empty)
+        Else
+            e.Cancel = True
+        End If
+    End Sub
+
 End Class

@@ -38,7 +38,7 @@ Module Ambiente
     ''' Cancels a connect in progress and closes every decoder before the window goes.
     ''' </summary>
     Sub ChiudiFormMain(f As FormMain)
-        f.tsbCancel_Click(Nothing, EventArgs.Empty)
+        If Not f.IsDisposed Then f.tsbCancel_Click(Nothing, EventArgs.Empty)
         EvleLix.My.MyProject.Forms.FormMain = Nothing
     End Sub
 

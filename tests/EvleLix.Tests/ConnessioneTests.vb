@@ -77,6 +77,24 @@ Public Class ConnessioneTests
     End Sub
 
     <Fact>
+    Public Sub Chiudi_DopoLaConferma_DisconnetteIDecoders()
+        Dim f = ApriEConnetti()
+        Try
+            Risposta = DialogResult.No
+            f.Close()
+            Assert.False(f.IsDisposed)
+            Assert.NotNull(Decoders(2).DorveTra)
+            Risposta = DialogResult.Yes
+            f.Close()
+            Assert.Equal({strDomanda_ChiusuraProgramma, strDomanda_ChiusuraProgramma}, Messaggi)
+            Assert.True(f.IsDisposed)
+            Assert.All(Decoders.Values, Sub(d) Assert.Null(d.DorveTra))
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Connetti_IndirizzoDelPc_AvvisaENonConnette()
         Dim proprio = Net.Dns.GetHostAddresses(Net.Dns.GetHostName()).First().ToString()
         ScriviConfigurazione("{""1"":{""Descrizione"":""PC"",""IndirizzoIp"":""" & proprio & """}}")
@@ -127,6 +145,9 @@ Public Class ConnessioneSenzaDecoderTests
             Dim client = ascolto.AcceptTcpClient()
             Threading.Thread.Sleep(1500)
             Assert.True(f.tsbCancel.Enabled)
+            f.Close()
+            Assert.Equal({strAvviso_InvioDecoders}, Messaggi)
+            Assert.False(f.IsDisposed)
             f.tsbCancel.PerformClick()
             Assert.Null(Decoders(5).DorveTra)
             Assert.True(f.tsbConnect.Enabled And Not f.tsbCancel.Enabled)
