@@ -48,7 +48,6 @@ Public Class FinestraTests
             Assert.Empty(Messaggi)
         Finally
             ChiudiFormMain(f)
-            IO.Directory.Delete(utility, True)
         End Try
     End Sub
 
