@@ -22,15 +22,14 @@ Public Class FormMain
     Private Sub FormMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim fs As New FormStartup
         fs.Start()
-        ApplicaLingua()
-        fs.Info = strAttendi
-        LeggiConfigurazione()
         For n As Integer = 1 To MaxDecoders
             Dim p As New DorveTraControlPanel With {.TitoloDecoder = "Decoder " & n}
             Pannelli.Add(n, p)
             flpDecoders.Controls.Add(p)
         Next
         ApplicaLingua()
+        fs.Info = strAttendi
+        LeggiConfigurazione()
         MostraDecoders()
         fs.Close()
     End Sub
@@ -330,11 +329,18 @@ Public Class FormMain
         Next
     End Sub
 
-    Private Sub btnSetTime_Click(sender As Object, e As EventArgs) Handles btnSetTime.Click
+    ''' <summary>
+    ''' After the question, lavoro runs on the ticked decoders that are connected.
+    ''' </summary>
+    Private Sub DopoConferma(domanda As String, lavoro As Action(Of List(Of Integer)))
         Dim lista = Connessi()
-        If lista.Count > 0 AndAlso Messaggio(strDomanda_AggiornaOrario, MessageBoxButtons.YesNo) = DialogResult.Yes Then
-            ImpostaOra(lista)
+        If lista.Count > 0 AndAlso Messaggio(domanda, MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            lavoro(lista)
         End If
+    End Sub
+
+    Private Sub btnSetTime_Click(sender As Object, e As EventArgs) Handles btnSetTime.Click
+        DopoConferma(strDomanda_AggiornaOrario, AddressOf ImpostaOra)
     End Sub
 
     Friend Sub ImpostaOra(lista As List(Of Integer))
@@ -344,10 +350,7 @@ Public Class FormMain
     End Sub
 
     Private Sub btnSync_Click(sender As Object, e As EventArgs) Handles btnSync.Click
-        Dim lista = Connessi()
-        If lista.Count > 0 AndAlso Messaggio(strDomanda_Sincronizzare, MessageBoxButtons.YesNo) = DialogResult.Yes Then
-            Sincronizza(lista)
-        End If
+        DopoConferma(strDomanda_Sincronizzare, AddressOf Sincronizza)
     End Sub
 
     ''' <summary>
@@ -371,10 +374,7 @@ Public Class FormMain
     End Sub
 
     Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
-        Dim lista = Connessi()
-        If lista.Count > 0 AndAlso Messaggio(strDomanda_Continuare, MessageBoxButtons.YesNo) = DialogResult.Yes Then
-            AzzeraMemoria(lista)
-        End If
+        DopoConferma(strDomanda_Continuare, AddressOf AzzeraMemoria)
     End Sub
 
     Friend Sub AzzeraMemoria(lista As List(Of Integer))
