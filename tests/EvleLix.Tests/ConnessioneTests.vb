@@ -77,6 +77,29 @@ Public Class ConnessioneTests
     End Sub
 
     <Fact>
+    Public Sub Connetti_UnDecoderNonRisponde_ChiedeSeContinuareConGliAltri()
+        ' The stand-in listens on IPv4 only, so nothing answers at ::1.
+        ScriviConfigurazione("{""2"":{""Descrizione"":""Partenza"",""IndirizzoIp"":""127.0.0.2""},""6"":{""Descrizione"":""Assente"",""IndirizzoIp"":""::1""}}")
+        Dim f = ApriFormMain()
+        Try
+            f.tsbSelectAll.PerformClick()
+            Risposta = DialogResult.No
+            f.tsbConnect.PerformClick()
+            Assert.True(Attendi(Function() f.tsbConnect.Enabled, 15))
+            Assert.Equal({strAvviso_ImpossibileConnettereDecoder & " ::1", strDomanda_ContinuareSoloDisponibili}, Messaggi)
+            Assert.Null(Decoders(2).DorveTra)
+
+            Risposta = DialogResult.Yes
+            f.tsbConnect.PerformClick()
+            Assert.True(Attendi(Function() f.Pannelli(2).Link, 15))
+            Assert.NotNull(Decoders(2).DorveTra)
+            Assert.False(f.Pannelli(6).Link)
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Chiudi_DopoLaConferma_DisconnetteIDecoders()
         Dim f = ApriEConnetti()
         Try
