@@ -61,6 +61,13 @@ Module Ambiente
         Return f
     End Function
 
+    ''' <summary>
+    ''' Seconds by which the clock shown in the panel is ahead of the PC's.
+    ''' </summary>
+    Function ScartoDalPc(p As DorveTraControlPanel) As Double
+        Return (Date.ParseExact(p.DataOra, "dd/MM/yyyy HH:mm:ss.fff", Nothing) - Now).TotalSeconds
+    End Function
+
     Function Attendi(condizione As Func(Of Boolean), Optional secondi As Double = 10) As Boolean
         Dim limite = Now.AddSeconds(secondi)
         Do Until condizione()

@@ -63,8 +63,7 @@ Public Class ConnessioneTests
             Assert.Equal("25 °C", f.Pannelli(3).Temperatura)
             Assert.Equal("12.0 V", f.Pannelli(3).Tensione)
             Assert.True(f.Pannelli(3).RTCC)
-            Dim oraDecoder = Date.ParseExact(f.Pannelli(3).DataOra, "dd/MM/yyyy HH:mm:ss.fff", Nothing)
-            Assert.InRange((oraDecoder - Now).TotalSeconds, DecoderStandIn.Offset - 3, DecoderStandIn.Offset + 1)
+            Assert.InRange(ScartoDalPc(f.Pannelli(3)), DecoderStandIn.Offset - 3, DecoderStandIn.Offset + 1)
             Assert.Empty(Messaggi)
 
             f.tsbDisconnect.PerformClick()

@@ -11,10 +11,6 @@ Public Class OrologiTests
         Me.StandIn = standIn
     End Sub
 
-    Private Shared Function ScartoDalPc(p As DorveTraControlPanel) As Double
-        Return (Date.ParseExact(p.DataOra, "dd/MM/yyyy HH:mm:ss.fff", Nothing) - Now).TotalSeconds
-    End Function
-
     <Fact>
     Public Sub OttieniOra_MostraLOraDeiDecoders_EAvvisaDelloScarto()
         Dim f = ApriEConnetti()
