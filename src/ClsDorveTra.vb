@@ -12,6 +12,10 @@ Public Class ClsDorveTra
     Private t As Threading.Thread = Nothing
     Private sp As IO.Ports.SerialPort = Nothing
     Private tc As Net.Sockets.TcpClient = Nothing
+    ''' <summary>
+    ''' How long, in milliseconds, the open methods wait for the decoder's id.
+    ''' </summary>
+    Const AttesaIdLettore As Integer = 5000
 
 #Region " Proprietà "
     ''' <summary>
@@ -182,6 +186,7 @@ Public Class ClsDorveTra
     Event RxData(sender As Object)
 
     Event StatoLettore(sender As Object, s As structStatoLettore)
+    Event Transito(sender As Object, s As structTransito)
 
     Event RispostaAzzeraMillisecondi(sender As Object)
     Event RispostaResetMemoria(sender As Object)
@@ -214,7 +219,7 @@ Public Class ClsDorveTra
 
     Private Function FixIndirizzoIpForDummies(IndirizzoIp As String) As String
         Dim ar = IndirizzoIp.Split(".")
-        If (Not ar Is Nothing) AndAlso ar.Length = 4 Then
+        If (Not ar Is Nothing) AndAlso ar.Length = 4 AndAlso ar.All(Function(x) IsNumeric(x)) Then
             Return CInt(ar(0)) & "." & CInt(ar(1)) & "." & CInt(ar(2)) & "." & CInt(ar(3))
         Else
             'non CONSENTO TCP SOFISTICATI!
@@ -249,15 +254,25 @@ Public Class ClsDorveTra
 
                     t.Start()
 
+                    ' As on TCP, reader 1 is asked for the clock, so a decoder that sends nothing
+                    ' unprompted answers too.
+                    If ConsultaDataOra(1) Then
+                        'ok
+                    End If
 
-                    ' The call returns only when IdLettore becomes non-zero, on the first
-                    ' StatoLettore or RispostaConsultaDataOra read by the reader thread. There is
-                    ' no timeout. The close methods never reset IdLettore, so a later open does
-                    ' not wait.
-                    Do Until IdLettore <> 0
+                    ' The call returns when IdLettore becomes non-zero, on the first StatoLettore
+                    ' or RispostaConsultaDataOra read by the reader thread. Without an id within
+                    ' AttesaIdLettore the port is closed and the open fails. The close methods
+                    ' never reset IdLettore, so a later open does not wait.
+                    Dim Limite As Date = Now.AddMilliseconds(AttesaIdLettore)
+                    Do Until IdLettore <> 0 OrElse Now > Limite
                         Threading.Thread.Sleep(25)
                     Loop
 
+                    If IdLettore = 0 Then
+                        CloseSerialPort()
+                        Return False
+                    End If
 
                     Return True
                 End If
@@ -293,11 +308,17 @@ Public Class ClsDorveTra
 
                         t.Start()
 
-
-                        Do Until IdLettore <> 0
+                        ' As on the serial port, without an id within AttesaIdLettore the
+                        ' connection is closed and the open fails.
+                        Dim Limite As Date = Now.AddMilliseconds(AttesaIdLettore)
+                        Do Until IdLettore <> 0 OrElse Now > Limite
                             Threading.Thread.Sleep(25)
                         Loop
 
+                        If IdLettore = 0 Then
+                            CloseTcpClient()
+                            Return False
+                        End If
 
                         Return True
                     End If
@@ -356,71 +377,80 @@ Public Class ClsDorveTra
             ' is the start of the reading cycle, not the moment the decoder sent the reply.
             DataOraInizioCiclo = Now
 
-            '******** SERIAL PORT ********
-            '*****************************
-            If Not sp Is Nothing Then
+            ' A frame that is not Base64, or a stream or port that fails, ends this cycle and drops
+            ' what is buffered; the next cycle reads again.
+            Try
 
-                ' The serial buffer accumulates across cycles, and Gestione removes at most one
-                ' message per call. Several queued messages therefore drain one per cycle.
-                BufferPerEventi &= sp.ReadExisting
+                '******** SERIAL PORT ********
+                '*****************************
+                If Not sp Is Nothing Then
 
-                If Not BufferPerEventi Is Nothing AndAlso BufferPerEventi.Trim.Length > 0 Then
-                    Gestione(BufferPerEventi)
-                End If
+                    ' The serial buffer accumulates across cycles, and Gestione removes at most one
+                    ' message per call. Several queued messages therefore drain one per cycle.
+                    BufferPerEventi &= sp.ReadExisting
 
-                '******** TCP CLIENT ********
-                '****************************
-            ElseIf Not tc Is Nothing Then
+                    If Not BufferPerEventi Is Nothing AndAlso BufferPerEventi.Trim.Length > 0 Then
+                        Gestione(BufferPerEventi)
+                    End If
 
-                Dim NetStrm As Net.Sockets.NetworkStream = tc.GetStream
+                    '******** TCP CLIENT ********
+                    '****************************
+                ElseIf Not tc Is Nothing Then
 
-                If Not NetStrm Is Nothing AndAlso NetStrm.DataAvailable Then
+                    Dim NetStrm As Net.Sockets.NetworkStream = tc.GetStream
 
-                    If NetStrm.CanRead Then
+                    If Not NetStrm Is Nothing AndAlso NetStrm.DataAvailable Then
 
-                        '38*2+1 = 77>75 ovvero il precedente buffer tcp connect non gestiva la lettura
-                        Dim Buffer(tc.SendBufferSize) As Byte
+                        If NetStrm.CanRead Then
 
-                        NetStrm.Read(Buffer, 0, Buffer.Length)
+                            '38*2+1 = 77>75 ovvero il precedente buffer tcp connect non gestiva la lettura
+                            Dim Buffer(tc.SendBufferSize) As Byte
 
-                        Dim FoundGraffaChiusa As Boolean = False
+                            NetStrm.Read(Buffer, 0, Buffer.Length)
 
-                        BufferPerEventi &= Text.Encoding.ASCII.GetString(Buffer).Replace("" & vbNullChar, "")
+                            Dim FoundGraffaChiusa As Boolean = False
 
-                        ' Each pass handles one complete {...} frame and drops everything up to
-                        ' and including its "}". A "{" with no "}" yet leaves the tail for the
-                        ' next read. Text with no "{" at all is discarded.
-                        Do Until (BufferPerEventi.Trim.Length = 0) Or FoundGraffaChiusa
+                            BufferPerEventi &= Text.Encoding.ASCII.GetString(Buffer).Replace("" & vbNullChar, "")
 
-                            If BufferPerEventi.Contains(GraffaAperta) Then
+                            ' Each pass handles one complete {...} frame and drops everything up to
+                            ' and including its "}". A "{" with no "}" yet leaves the tail for the
+                            ' next read. Text with no "{" at all is discarded.
+                            Do Until (BufferPerEventi.Trim.Length = 0) Or FoundGraffaChiusa
 
-                                If BufferPerEventi.Contains(GraffaChiusa) Then
-                                    Dim BufferTcpIp As String = BufferPerEventi.Substring(0, BufferPerEventi.IndexOf(GraffaChiusa) + 1).Replace(GraffaAperta, "").Replace(GraffaChiusa, "")
+                                If BufferPerEventi.Contains(GraffaAperta) Then
 
-                                    Dim SerialBuffer() As Byte = Convert.FromBase64String(BufferTcpIp)
+                                    If BufferPerEventi.Contains(GraffaChiusa) Then
+                                        Dim BufferTcpIp As String = BufferPerEventi.Substring(0, BufferPerEventi.IndexOf(GraffaChiusa) + 1).Replace(GraffaAperta, "").Replace(GraffaChiusa, "")
 
-                                    Dim FromBase64ToCharBuffer As String = Text.Encoding.GetEncoding(28591).GetString(SerialBuffer)
+                                        Dim SerialBuffer() As Byte = Convert.FromBase64String(BufferTcpIp)
 
-                                    If Not FromBase64ToCharBuffer Is Nothing AndAlso FromBase64ToCharBuffer.Trim.Length > 0 Then
-                                        ' Gestione works on a decoded copy and parses at most one
-                                        ' message per call. Only the first decoder message in each
-                                        ' braced frame is handled; the rest of that copy is
-                                        ' dropped.
-                                        Gestione(FromBase64ToCharBuffer)
+                                        Dim FromBase64ToCharBuffer As String = Text.Encoding.GetEncoding(28591).GetString(SerialBuffer)
 
+                                        If Not FromBase64ToCharBuffer Is Nothing AndAlso FromBase64ToCharBuffer.Trim.Length > 0 Then
+                                            ' Gestione works on a decoded copy and parses at most one
+                                            ' message per call. Only the first decoder message in each
+                                            ' braced frame is handled; the rest of that copy is
+                                            ' dropped.
+                                            Gestione(FromBase64ToCharBuffer)
+                                        End If
+
+                                        ' An empty or blank frame is dropped too, so the loop moves on.
                                         BufferPerEventi = BufferPerEventi.Substring(BufferPerEventi.IndexOf(GraffaChiusa) + 1)
+                                    Else
+                                        FoundGraffaChiusa = True
                                     End If
                                 Else
-                                    FoundGraffaChiusa = True
+                                    BufferPerEventi = String.Empty
                                 End If
-                            Else
-                                BufferPerEventi = String.Empty
-                            End If
-                        Loop
+                            Loop
 
+                        End If
                     End If
                 End If
-            End If
+
+            Catch ex As Exception
+                BufferPerEventi = String.Empty
+            End Try
 
             DataOraFineCiclo = Now
 
@@ -444,10 +474,10 @@ Public Class ClsDorveTra
 
         If Buffer.Trim.Length > 0 Then
 
-            ' A lone NUL is dropped here. Otherwise the second character would be read from a
+            ' A lone NUL is the start of a message whose type byte has not arrived yet, so it waits
+            ' for the next call. Otherwise the second character would be read from a
             ' one-character string, Mid would give "", and AscW("") throws.
             If (Buffer.Trim.Length = 1) AndAlso (Buffer.Trim = vbNullChar) Then
-                Buffer = String.Empty
                 Exit Sub
             End If
 
@@ -479,10 +509,12 @@ Public Class ClsDorveTra
 
                     If StrMessaggio.EndsWith(vbCrLf) Then
                         If DataConversionRispostaVersioneFirmware(StrMessaggio, 10) Then
-
-                            Buffer = Buffer.Substring(Buffer.IndexOf(vbCrLf) + 2)
-
+                            'ok
                         End If
+
+                        ' The reply is taken off the buffer whatever its checksum, so a bad one
+                        ' cannot block the messages behind it.
+                        Buffer = Buffer.Substring(Buffer.IndexOf(vbCrLf) + 2)
 
                     End If
 
@@ -548,9 +580,10 @@ Public Class ClsDorveTra
     End Sub
 
     ''' <summary>
-    ''' This takes the first Lenght characters. Buffer is shortened only when those characters end
-    ''' in CR LF. A shorter Buffer returns "", which AnalizzaBuffer treats as nothing to parse.
-    ''' Lenght is a String, so the Integer arguments are converted.
+    ''' This takes the first Lenght characters off Buffer, also when they do not end in CR LF, so a
+    ''' corrupted message cannot block those behind it. A shorter Buffer returns "", which
+    ''' AnalizzaBuffer treats as nothing to parse. Lenght is a String, so the Integer arguments are
+    ''' converted.
     ''' </summary>
     Private Function ControlloBuffer(ByRef Buffer As String, Lenght As String) As String
         Dim exstr As String = String.Empty
@@ -563,6 +596,8 @@ Public Class ClsDorveTra
             If exstr.EndsWith(vbCrLf) Then
                 Buffer = Buffer.Substring(Lenght)
                 Return exstr
+            Else
+                Buffer = Buffer.Substring(Lenght)
             End If
         End If
 
@@ -788,6 +823,8 @@ Public Class ClsDorveTra
             ret.EM = BitConverter.ToInt16(strByte, 0)
 
             If ChecksumOutput(bytes, 26, ret.CHKSUM) Then
+                RaiseEvent Transito(Me, ret)
+
                 Return True
             Else
                 Return False
@@ -809,7 +846,7 @@ Public Class ClsDorveTra
 
             ' IdLettore is set before the checksum is checked, so a frame that later fails the
             ' checksum can still supply the id the open methods wait for. Only the first non-zero
-            ' id is kept. A decoder that reports id 0 never ends that wait.
+            ' id is kept. A decoder that reports id 0 lets that wait run out.
             If IdLettore = 0 Then
                 IdLettore = ret.ID
             End If
@@ -1271,8 +1308,7 @@ Public Class ClsDorveTra
             PutDateTime(12) = &H0
 
             ' Bytes 0 to 9 are summed and halved into byte 13, and bytes 10 to 13 form the
-            ' checksum field. A high reader id or year can push the halved sum above 255; the
-            ' copy-back then overflows and the function returns False without writing.
+            ' checksum field. A halved sum above 255 carries into byte 12.
             ChecksumInput(PutDateTime, 10, PutDateTime(13))
 
             PutDateTime(14) = &HD
@@ -1922,10 +1958,9 @@ Public Class ClsDorveTra
 
     ''' <summary>
     ''' Command checksum: it adds the bytes before index to the value passed in, then halves and
-    ''' truncates. Callers pass a Byte array element ByRef, so the Double is copied back into that
-    ''' Byte. A result above 255 raises an OverflowException on the copy-back, and the caller's
-    ''' Catch returns False without writing. Example for ConsultaDataOra to reader 1: 0 + 5 + 1 = 6,
-    ''' halved to 3.
+    ''' truncates. Callers pass the last Byte of the 4-byte field at index ByRef, so the Double is
+    ''' copied back into that Byte; a result above 255 is big-endian, its high part in the byte
+    ''' before. Example for ConsultaDataOra to reader 1: 0 + 5 + 1 = 6, halved to 3.
     ''' </summary>
     Private Function ChecksumInput(bytes() As Byte, index As Integer, ByRef value As Double) As Boolean
         Try
@@ -1940,6 +1975,9 @@ Public Class ClsDorveTra
 
             value = value / 2
             value = Math.Truncate(value)
+
+            bytes(index + 2) = value \ 256
+            value = value Mod 256
 
             Return True
         Catch ex As Exception

@@ -151,11 +151,13 @@ Public Class DorveTraControlPanel
             Return
 
         ElseIf (Asc(e.KeyChar) >= 48 Or Asc(e.KeyChar) <= 57) And Asc(e.KeyChar) <> 46 Then     'Digit
-            ' A digit is refused once the group after the last dot, or the whole text if there is
-            ' no dot yet, already has three characters. For example, "10.200" takes no further
-            ' digit.
+            ' A digit is refused once the group it goes into, the one at the caret once any selection
+            ' is taken out, already has three characters. For example, "10.200" with the caret at
+            ' the end takes no further digit, but does with the whole text or "200" selected.
             If DirectCast(sender, TextBox).Text.Trim().Length > 0 Then    'Non è il primo Digit
-                If (DirectCast(sender, TextBox).Text.Trim.Contains(".") AndAlso Not (DirectCast(sender, TextBox).Text.Trim.Substring(DirectCast(sender, TextBox).Text.Trim.LastIndexOf(".") + 1, DirectCast(sender, TextBox).Text.Trim.Length - DirectCast(sender, TextBox).Text.Trim.LastIndexOf(".") - 1).Count < 3)) Or (Not DirectCast(sender, TextBox).Text.Trim.Contains(".") AndAlso Not (DirectCast(sender, TextBox).Text.Trim.Length < 3)) Then      'Completamento dell'Octect
+                Dim Testo As String = DirectCast(sender, TextBox).Text.Remove(DirectCast(sender, TextBox).SelectionStart, DirectCast(sender, TextBox).SelectionLength)
+                Testo = Testo.Substring(0, DirectCast(sender, TextBox).SelectionStart) & Testo.Substring(DirectCast(sender, TextBox).SelectionStart).Split("."c)(0)
+                If (Testo.Trim.Contains(".") AndAlso Not (Testo.Trim.Substring(Testo.Trim.LastIndexOf(".") + 1, Testo.Trim.Length - Testo.Trim.LastIndexOf(".") - 1).Count < 3)) Or (Not Testo.Trim.Contains(".") AndAlso Not (Testo.Trim.Length < 3)) Then      'Completamento dell'Octect
                     e.Handled = True
                     Return
                 End If

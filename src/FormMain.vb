@@ -175,7 +175,7 @@ Public Class FormMain
     End Sub
 
     ''' <summary>
-    ''' Runs off the UI thread, since OpenTcpClient waits for the decoder's id with no time limit.
+    ''' Runs off the UI thread, since OpenTcpClient waits seconds for the decoder's id.
     ''' </summary>
     Private Sub Connetti(lista As List(Of Integer))
         Dim falliti As New List(Of Integer)

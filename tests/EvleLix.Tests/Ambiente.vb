@@ -123,3 +123,58 @@ Public Class DecoderStandIn
     End Sub
 
 End Class
+
+''' <summary>
+''' A decoder at one address that accepts one connection and sends Invii over and over, each in a
+''' write of its own, until disposed.
+''' </summary>
+Public Class FintoDecoder
+    Implements IDisposable
+
+    Private ReadOnly Ascolto As Net.Sockets.TcpListener
+    Private Chiuso As Boolean = False
+
+    Public Sub New(indirizzo As String, ParamArray invii As String())
+        Ascolto = New Net.Sockets.TcpListener(Net.IPAddress.Parse(indirizzo), DecoderTcpPort)
+        Ascolto.Start()
+        Dim t As New Threading.Thread(Sub()
+                                          Try
+                                              Using client = Ascolto.AcceptTcpClient()
+                                                  Do Until Chiuso
+                                                      For Each invio In invii
+                                                          Dim b = Text.Encoding.ASCII.GetBytes(invio)
+                                                          client.GetStream().Write(b, 0, b.Length)
+                                                          Threading.Thread.Sleep(150)
+                                                      Next
+                                                  Loop
+                                              End Using
+                                          Catch ex As Exception
+                                          End Try
+                                      End Sub) With {.IsBackground = True}
+        t.Start()
+    End Sub
+
+    ''' <summary>
+    ''' A decoder message as ClsDorveTra reads it: 0, code, id, the parameters, the plain sum as a
+    ''' big-endian Int32, CR LF, in {Base64}.
+    ''' </summary>
+    Public Shared Function Frame(codice As Byte, id As Byte, ParamArray parametri As Byte()) As String
+        Dim messaggio = New Byte() {0, codice, id}.Concat(parametri).ToList()
+        messaggio.AddRange(BitConverter.GetBytes(messaggio.Sum(Function(b) CInt(b))).Reverse())
+        messaggio.AddRange({13, 10})
+        Return "{" & Convert.ToBase64String(messaggio.ToArray()) & "}"
+    End Function
+
+    ''' <summary>
+    ''' StatoLettore of decoder id: 16/12/2026 10:20:30.000, RTCC, 25 °C, 12.0 V.
+    ''' </summary>
+    Public Shared Function StatoLettore(id As Byte) As String
+        Return Frame(&H51, id, 26, 12, 16, 10, 20, 30, 0, 0, 0, 0, 1, 25, 120, 0, 0, 0, 0, 0)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Chiuso = True
+        Ascolto.Stop()
+    End Sub
+
+End Class

@@ -30,6 +30,34 @@ Public Class ConnessioneTests
     End Sub
 
     <Fact>
+    Public Sub IndirizzoIp_UnaCifraSulTestoSelezionatoOInUnGruppoPrecedente_EAccettata()
+        IO.File.Delete(FileConfigurazione)
+        Dim f = ApriFormMain()
+        Try
+            f.tsbEdit.PerformClick()
+            Dim tb = f.Pannelli(4).txtIndirizzoIp
+            tb.Text = "10.0.0.200"
+            tb.Select(tb.Text.Length, 0)
+            Assert.False(Digita(tb, "1"c))
+            tb.SelectAll()
+            Assert.True(Digita(tb, "1"c))
+            tb.Select(2, 0)
+            Assert.True(Digita(tb, "5"c))
+        Finally
+            ChiudiFormMain(f)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Presses the key in the box as typing does; True where the box takes it.
+    ''' </summary>
+    Private Function Digita(tb As TextBox, tasto As Char) As Boolean
+        Dim e As New KeyPressEventArgs(tasto)
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tb, {e})
+        Return Not e.Handled
+    End Function
+
+    <Fact>
     Public Sub SelezionaTutto_SoloIDecodersAbilitati_ENessunoSelezionatoAvvisa()
         ScriviConfigurazione(ConfigurazioneDueDecoders())
         Dim f = ApriFormMain()
@@ -141,6 +169,9 @@ Public Class ConnessioneSenzaDecoderTests
 
     <Fact>
     Public Sub Connetti_NessunDecoderRisponde_AvvisaPerOgnunoEPerTutti()
+        ' At 127.0.0.3 a listener accepts and never answers; at 127.0.0.2 nothing listens.
+        Dim muto As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.3"), DecoderTcpPort)
+        muto.Start()
         ScriviConfigurazione(ConfigurazioneDueDecoders())
         Dim f = ApriFormMain()
         Try
@@ -150,9 +181,39 @@ Public Class ConnessioneSenzaDecoderTests
             Assert.Equal({strAvviso_ImpossibileConnettereDecoder & " 127.0.0.2", strAvviso_ImpossibileConnettereDecoder & " 127.0.0.3", strAvviso_ImpossibileConnettereDecoders}, Messaggi)
             Assert.False(f.Pannelli(2).Link)
             Assert.True(f.tsbConnect.Enabled)
+            ' The connection that got no id was closed.
+            Dim client = muto.AcceptTcpClient()
+            client.Client.ReceiveTimeout = 2000
+            Do While client.Client.Receive(New Byte(99) {}) > 0
+            Loop
         Finally
             ChiudiFormMain(f)
+            muto.Stop()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The decoder's passages come as events, also past noise before a brace or an empty frame.
+    ''' </summary>
+    <Theory>
+    <InlineData("")>
+    <InlineData("~{}")>
+    <InlineData("{}")>
+    Public Sub Transiti_ArrivanoComeEventi_AncheDopoUnDisturbo(disturbo As String)
+        Dim transito = FintoDecoder.Frame(&H50, 8, 26, 12, 16, 10, 20, 30, 0, 0, 4, 210, 0, 0, 0, 1, 0, 0, 0, 0, 0, 0, 0, 0, 0)
+        Using finto As New FintoDecoder("127.0.0.8", FintoDecoder.StatoLettore(8), disturbo, transito)
+            Dim dt As New ClsDorveTra("8", "127.0.0.8", DecoderTcpPort)
+            Dim transiti As New Concurrent.ConcurrentQueue(Of structTransito)
+            AddHandler dt.Transito, Sub(sender, t) transiti.Enqueue(t)
+            Try
+                Assert.True(dt.OpenTcpClient())
+                Assert.True(Attendi(Function() transiti.Count >= 2))
+                Assert.Equal("261216", transiti.First().Param1)
+                Assert.Equal(1234, transiti.First().Param3)
+            Finally
+                dt.CloseTcpClient()
+            End Try
+        End Using
     End Sub
 
     <Fact>
