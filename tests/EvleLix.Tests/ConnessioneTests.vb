@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 2 to 7: edit and save, select, connect, disconnect and live status, with the stand-in.
+''' Edit and save, select, connect, disconnect and live status, with the stand-in.
 ''' </summary>
 Public Class ConnessioneTests
     Implements IClassFixture(Of DecoderStandIn)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 12 to 16: language, remote assistance, manual, about and closing.
+''' Language, remote assistance, manual, about and closing.
 ''' </summary>
 Public Class FinestraTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 8 to 11: read, set and synchronise the decoders' clocks, reset their memory. The
+''' Read, set and synchronise the decoders' clocks, reset their memory. The
 ''' stand-in's clocks start DecoderStandIn.Offset seconds ahead of the PC's.
 ''' </summary>
 Public Class OrologiTests
