@@ -580,24 +580,23 @@ Public Class ClsDorveTra
     End Sub
 
     ''' <summary>
-    ''' This takes the first Lenght characters off Buffer, also when they do not end in CR LF, so a
-    ''' corrupted message cannot block those behind it. A shorter Buffer returns "", which
-    ''' AnalizzaBuffer treats as nothing to parse. Lenght is a String, so the Integer arguments are
-    ''' converted.
+    ''' This takes the first Lunghezza characters off Buffer, also when they do not end in CR LF, so
+    ''' a corrupted message cannot block those behind it. A shorter Buffer returns "", which
+    ''' AnalizzaBuffer treats as nothing to parse.
     ''' </summary>
-    Private Function ControlloBuffer(ByRef Buffer As String, Lenght As String) As String
+    Private Function ControlloBuffer(ByRef Buffer As String, Lunghezza As Integer) As String
         Dim exstr As String = String.Empty
 
-        If Buffer.Length >= Lenght Then
-            For x As Integer = 0 To Lenght - 1
+        If Buffer.Length >= Lunghezza Then
+            For x As Integer = 0 To Lunghezza - 1
                 exstr &= Buffer.Substring(x, 1)
             Next
 
             If exstr.EndsWith(vbCrLf) Then
-                Buffer = Buffer.Substring(Lenght)
+                Buffer = Buffer.Substring(Lunghezza)
                 Return exstr
             Else
-                Buffer = Buffer.Substring(Lenght)
+                Buffer = Buffer.Substring(Lunghezza)
             End If
         End If
 
@@ -1751,26 +1750,26 @@ Public Class ClsDorveTra
     Public Function RegolazioneSensibilita(IdLettore As Byte, SensibilitaSwitch As Byte, LivelloSensibilita As Byte) As Boolean
         Try
             If sp.IsOpen Then
-                Dim CmdSingoloRichiamoTransito(10) As Byte
+                Dim CmdSensibilita(10) As Byte
                 Dim Value() As Byte
 
-                CmdSingoloRichiamoTransito(0) = 0
-                CmdSingoloRichiamoTransito(1) = eProtocollo.RegolazioneSensibilita
-                CmdSingoloRichiamoTransito(2) = IdLettore
+                CmdSensibilita(0) = 0
+                CmdSensibilita(1) = eProtocollo.RegolazioneSensibilita
+                CmdSensibilita(2) = IdLettore
 
-                CmdSingoloRichiamoTransito(3) = SensibilitaSwitch
-                CmdSingoloRichiamoTransito(4) = LivelloSensibilita
+                CmdSensibilita(3) = SensibilitaSwitch
+                CmdSensibilita(4) = LivelloSensibilita
 
-                CmdSingoloRichiamoTransito(5) = &H0
-                CmdSingoloRichiamoTransito(6) = &H0
-                CmdSingoloRichiamoTransito(7) = &H0
+                CmdSensibilita(5) = &H0
+                CmdSensibilita(6) = &H0
+                CmdSensibilita(7) = &H0
 
-                ChecksumInput(CmdSingoloRichiamoTransito, 5, CmdSingoloRichiamoTransito(8))
+                ChecksumInput(CmdSensibilita, 5, CmdSensibilita(8))
 
-                CmdSingoloRichiamoTransito(9) = &HD
-                CmdSingoloRichiamoTransito(10) = &HA
+                CmdSensibilita(9) = &HD
+                CmdSensibilita(10) = &HA
 
-                sp.Write(CmdSingoloRichiamoTransito, 0, CmdSingoloRichiamoTransito.Length)
+                sp.Write(CmdSensibilita, 0, CmdSensibilita.Length)
 
                 Return True
             Else
@@ -1792,24 +1791,24 @@ Public Class ClsDorveTra
     Public Function TipoProtocollo(IdLettore As Byte, Protocollo As Byte) As Boolean
         Try
             If sp.IsOpen Then
-                Dim CmdRichiamoTransito(9) As Byte
+                Dim CmdProtocollo(9) As Byte
 
-                CmdRichiamoTransito(0) = 0
-                CmdRichiamoTransito(1) = eProtocollo.TipoProtocollo
-                CmdRichiamoTransito(2) = IdLettore
+                CmdProtocollo(0) = 0
+                CmdProtocollo(1) = eProtocollo.TipoProtocollo
+                CmdProtocollo(2) = IdLettore
 
-                CmdRichiamoTransito(3) = Protocollo
+                CmdProtocollo(3) = Protocollo
 
-                CmdRichiamoTransito(4) = &H0
-                CmdRichiamoTransito(5) = &H0
-                CmdRichiamoTransito(6) = &H0
+                CmdProtocollo(4) = &H0
+                CmdProtocollo(5) = &H0
+                CmdProtocollo(6) = &H0
 
-                ChecksumInput(CmdRichiamoTransito, 4, CmdRichiamoTransito(7))
+                ChecksumInput(CmdProtocollo, 4, CmdProtocollo(7))
 
-                CmdRichiamoTransito(8) = &HD
-                CmdRichiamoTransito(9) = &HA
+                CmdProtocollo(8) = &HD
+                CmdProtocollo(9) = &HA
 
-                sp.Write(CmdRichiamoTransito, 0, CmdRichiamoTransito.Length)
+                sp.Write(CmdProtocollo, 0, CmdProtocollo.Length)
 
                 Return True
             Else
