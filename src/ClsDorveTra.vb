@@ -410,7 +410,7 @@ Public Class ClsDorveTra
 
                             Dim FoundGraffaChiusa As Boolean = False
 
-                            BufferPerEventi &= Text.Encoding.ASCII.GetString(Buffer).Replace("" & vbNullChar, "")
+                            BufferPerEventi &= Text.Encoding.ASCII.GetString(Buffer).Replace(vbNullChar, "")
 
                             ' Each pass handles one complete {...} frame and drops everything up to
                             ' and including its "}". A "{" with no "}" yet leaves the tail for the
@@ -451,8 +451,6 @@ Public Class ClsDorveTra
             Catch ex As Exception
                 BufferPerEventi = String.Empty
             End Try
-
-            DataOraFineCiclo = Now
 
             ' The loop sleeps only while dictSyncDateTime is Nothing. While sync is active it
             ' polls without sleeping, so DataOraInizioCiclo stays close to the moment a clock
@@ -746,10 +744,9 @@ Public Class ClsDorveTra
     End Function
 
     ''' <summary>
-    ''' The reader thread writes these every cycle. InizioCiclo is the PC time used for clock sync.
+    ''' The reader thread writes this every cycle: the PC time used for clock sync.
     ''' </summary>
     Private DataOraInizioCiclo As Date = Now
-    Private DataOraFineCiclo As Date = Now
 
     Private Function DataConversionGeneric(bytes() As Byte) As Boolean
         Try
@@ -1059,7 +1056,7 @@ Public Class ClsDorveTra
                     ' The year byte is offset by 2000. A month, day or time field out of range, or
                     ' Millisecondi above 999, makes New Date throw, with the same outcome as a
                     ' non-numeric name. IsReady is set only after both times are stored.
-                    dictSyncDateTime(CInt(Name)).DataOraDecoder = New Date(2000 + CInt(ret.Anno), CInt(ret.Mese), CInt(ret.Giorno), CInt(ret.Ore), CInt(ret.Minuti), CInt(ret.Secondi), CInt(ret.Millisecondi))
+                    dictSyncDateTime(CInt(Name)).DataOraDecoder = New Date(2000 + ret.Anno, ret.Mese, ret.Giorno, ret.Ore, ret.Minuti, ret.Secondi, ret.Millisecondi)
 
                     dictSyncDateTime(CInt(Name)).IsReady = True
 
@@ -1405,7 +1402,6 @@ Public Class ClsDorveTra
         Try
             If sp.IsOpen Then
                 Dim CmdID(9) As Byte
-                Dim Value() As Byte
 
                 CmdID(0) = 0
                 CmdID(1) = eProtocollo.ImpostaIdLettore
@@ -1671,7 +1667,6 @@ Public Class ClsDorveTra
         Try
             If sp.IsOpen Then
                 Dim ImpostaModalitaTempo(10) As Byte
-                Dim Value() As Byte
 
                 ImpostaModalitaTempo(0) = 0
                 ImpostaModalitaTempo(1) = eProtocollo.ModalitaRappresentazioneTempo
@@ -1751,7 +1746,6 @@ Public Class ClsDorveTra
         Try
             If sp.IsOpen Then
                 Dim CmdSensibilita(10) As Byte
-                Dim Value() As Byte
 
                 CmdSensibilita(0) = 0
                 CmdSensibilita(1) = eProtocollo.RegolazioneSensibilita

@@ -1,6 +1,6 @@
 Public Module ModMain
-    Public Const ExtJSON As String = (".json")
-    Public Const ExtEXE As String = (".exe")
+    Public Const ExtJSON As String = ".json"
+    Public Const ExtEXE As String = ".exe"
     ''' <summary>
     ''' Read once when the module loads, for example Documents\Company\Product\Product.json.
     ''' </summary>
