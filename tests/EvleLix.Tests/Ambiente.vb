@@ -42,9 +42,6 @@ Module Ambiente
         EvleLix.My.MyProject.Forms.FormMain = Nothing
     End Sub
 
-    ''' <summary>
-    ''' Pumps the window's messages until condizione holds; False after secondi.
-    ''' </summary>
     Function ConfigurazioneDueDecoders() As String
         Return "{""2"":{""Descrizione"":""Partenza"",""IndirizzoIp"":""127.0.0.2""},""3"":{""Descrizione"":""Arrivo"",""IndirizzoIp"":""127.0.0.3""}}"
     End Function
@@ -68,6 +65,9 @@ Module Ambiente
         Return (Date.ParseExact(p.DataOra, "dd/MM/yyyy HH:mm:ss.fff", Nothing) - Now).TotalSeconds
     End Function
 
+    ''' <summary>
+    ''' Pumps the window's messages until condizione holds; False after secondi.
+    ''' </summary>
     Function Attendi(condizione As Func(Of Boolean), Optional secondi As Double = 10) As Boolean
         Dim limite = Now.AddSeconds(secondi)
         Do Until condizione()
